@@ -43,3 +43,19 @@ End Interface
 ''Delegate declarations for exception handlers
 Public Delegate Sub OSAsyncMessageHandler(ByVal piMessages As BExMessages)
 Public Delegate Sub OSAsyncExceptionHandler(ByVal piException As Exception)
+
+Public Interface IBEx7OpenResultWrapper
+  Property SapGuid() As String
+  Property Text() As String
+  Property Techname() As String
+  Property Uid() As String
+  Property ObjType() As String
+End Interface
+
+Public Interface IBEx7SavedObjectWrapper
+  Property Node() As String
+  Property Text() As String
+  Property Techname() As String
+  Property Role() As String
+  Property Overwritten() As Boolean
+End Interface

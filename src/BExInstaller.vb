@@ -139,7 +139,7 @@ Imports System.Runtime.InteropServices
 
         Catch ex As Exception
             ' Event ID 1, category 0, logged as an error.
-            psLog.WriteEntry("Registration of OSD dll did not succeed", EventLogEntryType.Error, 1, 0)
+            psLog.WriteEntry("Registration of OSD dll did not succeed", EventLogEntryType.Error, 1, 0S)
             Trace.WriteLine("Registration of OSD dll did not succeed")
             Trace.WriteLine("Exception:" & ex.ToString & vbCr & ex.StackTrace)
         End Try
@@ -207,7 +207,7 @@ Imports System.Runtime.InteropServices
             End If
 
         Catch ex As Exception
-            psLog.WriteEntry("Un-Registering of OSD dll did not succeed", EventLogEntryType.Error, 1, 0)
+            psLog.WriteEntry("Un-Registering of OSD dll did not succeed", EventLogEntryType.Error, 1, 0S)
             Trace.WriteLine("Un-Registering of OSD dll did not succeed")
             Trace.WriteLine("Exception:" & ex.Message & vbCr & ex.StackTrace)
         End Try

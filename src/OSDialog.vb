@@ -246,8 +246,12 @@ Friend Class OSDialog
     End Function
 
     Public Function GetWhereUsedList(ByVal pObjType As BExObjects.BExObjectType, ByVal pObjKey As String, Optional ByRef peMessages As BExMsg.BExMessages = Nothing) As OSWhereUsedList Implements IOSServicesProvider.GetWhereUsedList
-        MsgBox("Not yet implemented")
-        Return Nothing
+        CheckObjTypeAndKey(pObjType, pObjKey)
+        mDataProv.ClearServerMessageHandler()
+        Dim messages As BExMsg.BExMessages
+        Dim retData As OSWhereUsedList = mDataProv.CheckDeleteObject(pObjType, pObjKey, "", messages).WhereUsedList
+        HandleMessages(messages, "")
+        Return retData
     End Function
 
     ''' <summary>

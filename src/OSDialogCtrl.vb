@@ -1073,7 +1073,7 @@ Friend Class OSDialogCtrl
 
 		If mController.ObjTypeInfo.HasTechName Then
 			' enable edit of "search in long text" and "search in key":
-			chkSearchKey.Checked = mController.CurrentDisplay <> OSDisplayType.TitleOnly
+			chkSearchKey.Checked = mController.CurrentDisplay <> OSDisplayType.TextOnly
 			chkSearchDescription.Checked = (mController.CurrentDisplay <> OSDisplayType.KeyOnly)
 		Else
 			' set "search in long text" and "search in key" for object w/o key:

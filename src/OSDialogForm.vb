@@ -1474,7 +1474,7 @@ Partial Friend Class OSDialogForm
         If Controller.Context.SelectableSubObjectTypes.Length > 0 Then
             AddSubTypeItem(0)
             Dim lSubObjType As BExObjectType
-            For Each lSubObjType In Controller.Context.SelectableSubObjectTypes()
+            For Each lSubObjType In Controller.Context.SelectableSubObjectTypes
                 AddSubTypeItem(lSubObjType)
             Next
             cbxType.SelectedIndex = GetIndexFromSubType(mController.SelectedSubObjType)
@@ -1785,7 +1785,7 @@ Partial Friend Class OSDialogForm
                 ' A view that maintains links lets the user choose between removing the
                 ' reference and deleting the object. Any other view offers only the object
                 ' delete.
-                If Not mController.CurrentView.AllowsMaintainLinks() Then
+                If Not mController.CurrentView.AllowsMaintainLinks Then
                     If Not OSGlobal.QueryDeleteObject(lDisplayText) Then Return False
                     lDeleteDialogResult = OSDeleteDialogResult.DeleteObject
                 Else
@@ -2168,7 +2168,7 @@ Partial Friend Class OSDialogForm
         lFolderInfo = mController.CurrentFolderInfo
         If lFolderInfo Is Nothing Then Return
 
-        lViewName = mController(lFolderInfo.ViewID).Caption
+        lViewName = mController.Views(lFolderInfo.ViewID).Caption
         If mController.ViewPathRoot(lFolderInfo.ViewID) Is lFolderInfo Then
             lName = lViewName
         Else

@@ -98,7 +98,7 @@ Friend NotInheritable Class OSDlgController
 
         InitObjTypeInfos(mContext.ObjectType, mContext.SelectableSubObjectTypes)
 
-        mViews = ObjTypeInfo(mContext.ObjectType)(mContext.Mode)
+        mViews = ObjTypeInfo(mContext.ObjectType).Views(mContext.Mode)
 
         ' This must run after mViews is set and before InitialFolder, which scans only the
         ' roots registered here.
@@ -262,7 +262,7 @@ Friend NotInheritable Class OSDlgController
 
     Public ReadOnly Property Views(ByVal pViewID As String) As OSViewInfo
         Get
-            Return mViews(pViewID)
+            Return mViews.Item(pViewID)
         End Get
     End Property
 
@@ -1214,7 +1214,7 @@ Friend NotInheritable Class OSDlgController
 
                 lAttr2Found = False
                 For Each lAttr2 As OSAttribute In lObjTypeInfo2.SearchAttributes
-                    If lAttr1(lAttr2) Then
+                    If lAttr1.IsEqual(lAttr2) Then
                         lAttr2Found = True
                         Exit For
                     End If
@@ -1394,7 +1394,7 @@ Friend NotInheritable Class OSDlgController
             Return False
         End If
 
-        lFirstNode = piNodesTable(1)
+        lFirstNode = piNodesTable.Item(1)
 
         ' All three must hold: an object node, the same object type and the derived ID.
         If Not lFirstNode.IsFolder AndAlso _

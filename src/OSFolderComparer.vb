@@ -8,6 +8,6 @@ Friend Class OSFolderComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
         ' Case-insensitive comparison of the folder texts. y is passed first, so a sort with this
         ' comparer puts the folders in descending order.
-        Return [String].Compare(CType(y, OSFolderInfo).Text, CType(x, OSFolderInfo).Text, True)
+        Return [String].Compare(CType(y, OSFolderInfo).NodeData.Text, CType(x, OSFolderInfo).NodeData.Text, True)
     End Function
 End Class

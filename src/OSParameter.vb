@@ -110,7 +110,7 @@ Public Class OSParameter
 
      Else
 
-       If Me.mValueType = OSSearchAttrType.Text Then
+       If Me.mValueType = OSSearchAttrType.StringVal Then
          Return CStr(Me.Value)
        Else
          Return CType(Me.Value, OSDateSelection).ToString()
@@ -171,7 +171,7 @@ Public Class OSParameter
 
        If Me.ValueIsInitial() Then Return True
 
-       If Me.ValueType = OSSearchAttrType.Text Then
+       If Me.ValueType = OSSearchAttrType.StringVal Then
          If CStr(Me.Value) <> CStr(piOther.Value) Then Return False
          Return True
        End If

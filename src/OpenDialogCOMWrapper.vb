@@ -163,7 +163,7 @@ Public Class OpenDialogCOMWrapper
                 SelectedItem.ObjType = result.SelectedObjectInfo.ObjType.ToString()
                 SelectedItem.Uid = ""
 
-                provider.UpdateHistoryEntry(BExObjectType.StdQuery, result.SelectedObjectInfo.ObjKey, mMessages)
+                provider.UpdateHistoryEntry(result.SelectedObjectInfo.ObjType, result.SelectedObjectInfo.ObjKey, mMessages)
                 ' A message from the history update replaces the one from the dialog.
                 If Not mMessages.LastMessage Is Nothing Then
                     Me.mMessages = mMessages.LastMessage.Text

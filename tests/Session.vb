@@ -1,0 +1,64 @@
+Imports System.IO
+Imports System.Reflection
+Imports dramevel.bi.et.Communication
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Each test logs on to its own copy of the server's data file, with its own registry (HOME).
+''' </summary>
+Public Module Session
+    Friend Function LogOn(Optional ByVal pUser As String = "ANNA") As Boolean
+        Dim lFolder As String = Path.Combine(Path.GetTempPath(), "bex-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(lFolder)
+        Dim lData As String = Path.Combine(lFolder, "server-data.xml")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server-data.xml"), lData)
+        Environment.SetEnvironmentVariable("BEX_SERVER_DATA", lData)
+        Environment.SetEnvironmentVariable("HOME", lFolder)
+        CommunicationFactory.LogOff()
+        Return New CommunicationFactoryCOMWrapper().LogOn(True, pUser, "BWD", "localhost", 0, "001", "EN", "", "", "")
+    End Function
+
+    Friend ReadOnly Property Provider() As IOSDataProvider
+        Get
+            OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
+            Return OSGlobal.DataProv
+        End Get
+    End Property
+
+    Friend ReadOnly Property Server() As BackendServer.ServerStandIn
+        Get
+            Return CommunicationFactory.SAPConnection.Server
+        End Get
+    End Property
+
+    ''' <summary>A private field of a form, read the way its own handlers read it.</summary>
+    Friend Function Field(Of T)(ByVal pOwner As Object, ByVal pName As String) As T
+        Return CType(pOwner.GetType().GetField(pName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(pOwner), T)
+    End Function
+
+    ''' <summary>
+    ''' Runs pAction on the first open form of type T once it is shown, from a timer of the modal
+    ''' loop that pRun starts.
+    ''' </summary>
+    Friend Function DriveDialog(Of T As Form, R)(ByVal pRun As Func(Of R), ByVal pAction As Action(Of T)) As R
+        Dim lTimer As New Timer()
+        lTimer.Interval = 300
+        AddHandler lTimer.Tick, Sub()
+                                    For Each lForm As Form In Application.OpenForms
+                                        If TypeOf lForm Is T AndAlso lForm.Visible Then
+                                            lTimer.Stop()
+                                            Application.DoEvents()
+                                            pAction(CType(lForm, T))
+                                            Return
+                                        End If
+                                    Next
+                                End Sub
+        lTimer.Start()
+        Try
+            Return pRun()
+        Finally
+            lTimer.Dispose()
+        End Try
+    End Function
+End Module
