@@ -5,7 +5,8 @@ Imports System.Text
 Namespace Global.dramevel.bi.et.common.BExObjects
 
     ''' <summary>
-    ''' Object types. 0 is the initial value and also stands for "(All)" sub-types.
+    ''' Object types. 0 is the initial value and also stands for "(All)" sub-types. The search
+    ''' view shows as many attribute rows as ObjTypeCompoundAttribute.
     ''' </summary>
     Public Enum BExObjectType
         All = 0
@@ -15,7 +16,7 @@ Namespace Global.dramevel.bi.et.common.BExObjects
         StdQuery = 1
         QueryView = 2
         Workbook = 3
-        ConditionList = 4
+        ConditionList = 13
         Xcelsius = 5
         Role = 6
         FavoritesNode = 7
@@ -23,7 +24,7 @@ Namespace Global.dramevel.bi.et.common.BExObjects
         ObjTypeWebTemplate = 9
         ObjTypePortal = 10
         ObjTypeWebAnalyzer = 11
-        ObjTypeCompoundAttribute = 12
+        ObjTypeCompoundAttribute = 4
         RKF_QUERY = 20
         RKF_QUERYVIEW = 21
         RKF_WORKBOOK = 22

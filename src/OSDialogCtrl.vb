@@ -719,7 +719,7 @@ Friend Class OSDialogCtrl
 					lTotalString = lTotalString & CType(lProp.Key, String).TrimEnd
 				End If
 				If lTotalString.Substring(lTotalString.Length - 1, 1) <> ":" Then lTotalString = lTotalString & ":"
-				lTotalString = lTotalString & " " & CType(lProp.Value, String) & Environment.NewLine
+				lTotalString = lTotalString & " " & lProp.ValueAsString() & Environment.NewLine
 			End If
 		Next
 

@@ -409,7 +409,10 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
         End Property
     End Class
 
-    ''' <summary>A tool strip that shows the items of its Bar: buttons, and drop-downs for parent items.</summary>
+    ''' <summary>
+    ''' A tool strip that shows the items of its Bar: buttons, and for parent items split buttons
+    ''' whose button part clicks the item and whose arrow drops down its items.
+    ''' </summary>
     Public Class XPToolBar
         Inherits UserControl
 
@@ -455,7 +458,7 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
                 If lParent Is Nothing Then
                     mStrip.Items.Add(CreateButton(lItem))
                 Else
-                    Dim lDrop As New ToolStripDropDownButton()
+                    Dim lDrop As New ToolStripSplitButton()
                     Bind(lItem, lDrop)
                     For Each lChild As BarItem In lParent.Items
                         Dim lMenuItem As New ToolStripMenuItem()
@@ -485,7 +488,11 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
                                         End Sub
             lShow(Nothing, Nothing)
             AddHandler pItem.Changed, lShow
-            AddHandler pStripItem.Click, Sub(s, e) pItem.PerformClick()
+            If TypeOf pStripItem Is ToolStripSplitButton Then
+                AddHandler CType(pStripItem, ToolStripSplitButton).ButtonClick, Sub(s, e) pItem.PerformClick()
+            Else
+                AddHandler pStripItem.Click, Sub(s, e) pItem.PerformClick()
+            End If
         End Sub
     End Class
 
