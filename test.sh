@@ -2,12 +2,13 @@
 # Builds everything and runs the tests under Xvfb; prints "N passed, N failed".
 set -uo pipefail
 cd "$(dirname "$0")"
-dotnet build tests/Tests.vbproj -nologo -v q || exit 1
-dotnet build example/example.vbproj -nologo -v q || exit 1
+dotnet build tests/Tests.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
+dotnet build example/example.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
 runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 out=$(mktemp)
 for try in 1 2; do
-  xvfb-run -a -s "-screen 0 1280x900x24" mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow 2>&1 | tee "$out"
+  # A new HOME each run: Mono keeps the current user's registry under it.
+  HOME=$(mktemp -d) xvfb-run -a -s "-screen 0 1280x900x24" mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow 2>&1 | tee "$out"
   rc=${PIPESTATUS[0]}
   grep -q "Total:" "$out" && break
 done

@@ -5,7 +5,7 @@ Imports dramevel.bi.et.Communication
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Each test logs on to its own copy of the server's data file, with its own registry (HOME).
+''' Each test logs on to its own copy of the server's data file.
 ''' </summary>
 Public Module Session
     Friend Function LogOn(Optional ByVal pUser As String = "ANNA") As Boolean
@@ -14,7 +14,6 @@ Public Module Session
         Dim lData As String = Path.Combine(lFolder, "server-data.xml")
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server-data.xml"), lData)
         Environment.SetEnvironmentVariable("BEX_SERVER_DATA", lData)
-        Environment.SetEnvironmentVariable("HOME", lFolder)
         CommunicationFactory.LogOff()
         Return New CommunicationFactoryCOMWrapper().LogOn(True, pUser, "BWD", "localhost", 0, "001", "EN", "", "", "")
     End Function
@@ -31,6 +30,11 @@ Public Module Session
             Return CommunicationFactory.SAPConnection.Server
         End Get
     End Property
+
+    ''' <summary>The controller a dialog of the type builds over the library's provider.</summary>
+    Friend Function Controller(ByVal pType As BExObjectType, Optional ByVal pMode As OSMode = OSMode.Open, Optional ByVal pSubTypes As BExObjectType() = Nothing) As OSDlgController
+        Return New OSDlgController(New OSContext(CommunicationFactory.SAPConnection, pMode, pType, Provider, pSubTypes), Nothing, Nothing)
+    End Function
 
     ''' <summary>A private field of a form, read the way its own handlers read it.</summary>
     Friend Function Field(Of T)(ByVal pOwner As Object, ByVal pName As String) As T
