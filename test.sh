@@ -8,7 +8,7 @@ runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 out=$(mktemp)
 for try in 1 2; do
   # A new HOME each run: Mono keeps the current user's registry under it.
-  HOME=$(mktemp -d) xvfb-run -a -s "-screen 0 1280x900x24" mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow 2>&1 | tee "$out"
+  HOME=$(mktemp -d) timeout 1200 xvfb-run -a -s "-screen 0 1280x900x24" mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow 2>&1 | tee "$out"
   rc=${PIPESTATUS[0]}
   grep -q "Total:" "$out" && break
 done

@@ -42,27 +42,43 @@ Public Module Session
     End Function
 
     ''' <summary>
-    ''' Runs pAction on the first open form of type T once it is shown, from a timer of the modal
-    ''' loop that pRun starts.
+    ''' Runs pAction on the first open form of type T once it has been shown a while, from a timer
+    ''' of the modal loop that pRun starts.
     ''' </summary>
     Friend Function DriveDialog(Of T As Form, R)(ByVal pRun As Func(Of R), ByVal pAction As Action(Of T)) As R
         Dim lTimer As New Timer()
+        Dim lError As Exception = Nothing
+        Dim lVisibleTicks As Integer = 0
+        Dim lDriven As Form = Nothing
         lTimer.Interval = 300
         AddHandler lTimer.Tick, Sub()
                                     For Each lForm As Form In Application.OpenForms
                                         If TypeOf lForm Is T AndAlso lForm.Visible Then
-                                            lTimer.Stop()
-                                            Application.DoEvents()
-                                            pAction(CType(lForm, T))
+                                            ' Let the dialog finish its own start-up reads first;
+                                            ' a dialog still open 10 s after the action is closed.
+                                            lVisibleTicks += 1
+                                            If lVisibleTicks = 3 Then
+                                                lDriven = lForm
+                                                Application.DoEvents()
+                                                Try
+                                                    pAction(CType(lForm, T))
+                                                Catch ex As Exception
+                                                    lError = ex
+                                                End Try
+                                            ElseIf lVisibleTicks > 36 OrElse (lError IsNot Nothing AndAlso lVisibleTicks > 3) Then
+                                                If lError Is Nothing Then lError = New TimeoutException("The dialog stayed open")
+                                                lForm.Close()
+                                            End If
                                             Return
                                         End If
                                     Next
                                 End Sub
         lTimer.Start()
-        Try
-            Return pRun()
-        Finally
-            lTimer.Dispose()
-        End Try
+        Dim lResult As R = pRun()
+        lTimer.Dispose()
+        ' Each test starts with a new dialog form; the provider keeps one until it is disposed.
+        If lDriven IsNot Nothing Then lDriven.Dispose()
+        If lError IsNot Nothing Then Throw New Exception("The dialog's handlers failed", lError)
+        Return lResult
     End Function
 End Module
