@@ -10,7 +10,7 @@ Module Program
 
     Function Main(ByVal args As String()) As Integer
         If args.Length = 0 Then
-            Console.WriteLine("usage: example logon [user] | open QU|QUXC|XC|CR [title] | save CR|XC [title] | history TYPE | touch TYPE KEY" & _
+            Console.WriteLine("usage: example logon [user] | open QU|QUXC|XC|CR [title] | openobject TYPE [title] | save CR|XC [title] | history TYPE | touch TYPE KEY" & _
                               " | roles | addref TYPE KEY TEXT FA|RO | delete TYPE KEY [check|silent] | whereused TYPE KEY")
             Return 2
         End If
@@ -26,6 +26,11 @@ Module Program
                     Console.WriteLine("GetCustomProperty(OSD_SHOW_WB_TECHNAME): " & lFactory.GetCustomProperty("OSD_SHOW_WB_TECHNAME"))
                 Case "open"
                     Open(args)
+                Case "openobject"
+                    Dim lMessages As BExMessages = Nothing
+                    Dim lResult As OSOpenResult = Services.OpenObject(TypeArg(args, 1), Nothing, Nothing, Arg(args, 2), lMessages)
+                    Console.WriteLine("OpenObject: " & If(lResult Is Nothing, "Nothing", lResult.SelectedObjectInfo.ObjKey & " " & lResult.SelectedObjectInfo.ObjText))
+                    PrintMessages(lMessages)
                 Case "save"
                     Save(args)
                 Case "history"
