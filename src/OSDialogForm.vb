@@ -2251,6 +2251,9 @@ Partial Friend Class OSDialogForm
         mSaveResult = Nothing
 
         InitController(pContext)
+        ' Mono drops the window handle when a modal dialog closes. The refresh after a save
+        ' marshals its result through that handle, so the hidden form gets it back first.
+        If Not IsHandleCreated Then CreateHandle()
         InitWithoutData(mController, pParentForm, pTechName, pText, pDlgTitle)
         ' This is cleared after initialisation, so only exceptions raised while the dialog is
         ' shown reach the caller.

@@ -451,7 +451,23 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
             End Get
         End Property
 
+        ''' <summary>Drop-downs are windows of their own: they go with the toolbar.</summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then DisposeDropDowns()
+            MyBase.Dispose(disposing)
+        End Sub
+
+        Private Sub DisposeDropDowns()
+            For Each lItem As ToolStripItem In mStrip.Items
+                If TypeOf lItem Is ToolStripDropDownItem Then CType(lItem, ToolStripDropDownItem).DropDown.Dispose()
+            Next
+            mStrip.OverflowButton.DropDown.Dispose()
+        End Sub
+
         Private Sub Rebuild()
+            For Each lItem As ToolStripItem In mStrip.Items
+                If TypeOf lItem Is ToolStripDropDownItem Then CType(lItem, ToolStripDropDownItem).DropDown.Dispose()
+            Next
             mStrip.Items.Clear()
             For Each lItem As BarItem In mBar.Items
                 Dim lParent As ParentBarItem = TryCast(lItem, ParentBarItem)

@@ -18,7 +18,7 @@ Public Class SaveDeleteTests
                 f.edtDescription.Text = "Dashboard conditions"
                 f.edtTechName.Text = "CR_DASH"
                 f.btnOK.PerformClick()
-            End Sub)
+            End Sub, True)
         Assert.True(lRun, lWrapper.Messages)
         Assert.Equal(0S, lWrapper.OKCode)
         Assert.Equal("CR_DASH", lWrapper.SavedObject.Node)
@@ -29,6 +29,15 @@ Public Class SaveDeleteTests
         Assert.True(lWrapper.PostProcSaveAsNewResult.HistoryEntryUpdated)
         Assert.True(lWrapper.PostProcSaveAsNewResult.FolderEntryUpdated)
         Assert.Equal({"XC_DASH01", "CR_DASH"}, EntriesOf("F_ANNA_2"))
+        ' The next dialog reuses the form and refreshes its listing first; it must open again.
+        Dim lOpen As New OpenDialogCOMWrapper()
+        lOpen.ObjectType = "CR"
+        Session.DriveDialog(Of OSDialogForm, Boolean)(AddressOf lOpen.Run, _
+            Sub(f)
+                f.edtName.Text = "CR_DASH"
+                f.btnOK.PerformClick()
+            End Sub)
+        Assert.Equal("CR_DASH", lOpen.SelectedItem.SapGuid)
     End Sub
 
     <Fact>

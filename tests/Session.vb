@@ -45,7 +45,7 @@ Public Module Session
     ''' Runs pAction on the first open form of type T once it has been shown a while, from a timer
     ''' of the modal loop that pRun starts.
     ''' </summary>
-    Friend Function DriveDialog(Of T As Form, R)(ByVal pRun As Func(Of R), ByVal pAction As Action(Of T)) As R
+    Friend Function DriveDialog(Of T As Form, R)(ByVal pRun As Func(Of R), ByVal pAction As Action(Of T), Optional ByVal pKeepForm As Boolean = False) As R
         Dim lTimer As New Timer()
         Dim lError As Exception = Nothing
         Dim lVisibleTicks As Integer = 0
@@ -76,8 +76,8 @@ Public Module Session
         lTimer.Start()
         Dim lResult As R = pRun()
         lTimer.Dispose()
-        ' Each test starts with a new dialog form; the provider keeps one until it is disposed.
-        If lDriven IsNot Nothing Then lDriven.Dispose()
+        ' A test starts with a new dialog form unless it keeps this one; the provider reuses it.
+        If lDriven IsNot Nothing AndAlso Not pKeepForm Then lDriven.Dispose()
         If lError IsNot Nothing Then Throw New Exception("The dialog's handlers failed", lError)
         Return lResult
     End Function
