@@ -453,21 +453,21 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
 
         ''' <summary>Drop-downs are windows of their own: they go with the toolbar.</summary>
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing Then DisposeDropDowns()
+            If disposing Then
+                DisposeItemDropDowns()
+                mStrip.OverflowButton.DropDown.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
-        Private Sub DisposeDropDowns()
+        Private Sub DisposeItemDropDowns()
             For Each lItem As ToolStripItem In mStrip.Items
                 If TypeOf lItem Is ToolStripDropDownItem Then CType(lItem, ToolStripDropDownItem).DropDown.Dispose()
             Next
-            mStrip.OverflowButton.DropDown.Dispose()
         End Sub
 
         Private Sub Rebuild()
-            For Each lItem As ToolStripItem In mStrip.Items
-                If TypeOf lItem Is ToolStripDropDownItem Then CType(lItem, ToolStripDropDownItem).DropDown.Dispose()
-            Next
+            DisposeItemDropDowns()
             mStrip.Items.Clear()
             For Each lItem As BarItem In mBar.Items
                 Dim lParent As ParentBarItem = TryCast(lItem, ParentBarItem)
@@ -495,6 +495,7 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
 
         Private Sub Bind(ByVal pItem As BarItem, ByVal pStripItem As ToolStripItem)
             Dim lShow As EventHandler = Sub(s, e)
+                                            If pStripItem.IsDisposed Then Return
                                             pStripItem.Text = pItem.Text
                                             pStripItem.ToolTipText = pItem.Tooltip
                                             pStripItem.Enabled = pItem.Enabled
