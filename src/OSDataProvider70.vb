@@ -507,13 +507,15 @@ Friend Class OSDataProvider70
             With lResult.CheckResult
                 Dim lName As String = If(piObjKey = "", piObjTechName, piObjKey)
                 .OverallOK = False
-                If Not .ObjExists Then Return Refused(lResult, AddMessage(peMsgList, "NOT_FOUND", lName, piObjType.ToString()))
-                If Not .Authorized Then Return Refused(lResult, AddMessage(peMsgList, "NO_AUTH", piObjType.ToString()))
+                If Not .ObjExists Then AddMessage(peMsgList, "NOT_FOUND", lName, piObjType.ToString()) : Return lResult
+                If Not .Authorized Then AddMessage(peMsgList, "NO_AUTH", piObjType.ToString()) : Return lResult
                 If .ObjLockedByUser AndAlso Not (piCanDeleteIfLockedBySameUser AndAlso .LockUser = User) Then
-                    Return Refused(lResult, AddMessage(peMsgList, "LOCKED", lName, .LockUser))
+                    AddMessage(peMsgList, "LOCKED", lName, .LockUser)
+                    Return lResult
                 End If
                 If .WhereUsedList.Count > 0 AndAlso Not piCanDeleteIfUsed Then
-                    Return Refused(lResult, AddMessage(peMsgList, "USED", lName, CStr(.WhereUsedList.Count)))
+                    AddMessage(peMsgList, "USED", lName, CStr(.WhereUsedList.Count))
+                    Return lResult
                 End If
                 .OverallOK = True
             End With
@@ -529,11 +531,6 @@ Friend Class OSDataProvider70
             lResult.Deleted = True
             Return lResult
         End SyncLock
-    End Function
-
-    Private Shared Function Refused(ByVal pResult As OSDeleteResult, ByVal pIgnored As Boolean) As OSDeleteResult
-        pResult.Deleted = False
-        Return pResult
     End Function
 
 #End Region
@@ -620,7 +617,7 @@ Friend Class OSDataProvider70
             lResult.CheckResult.ObjExists = lFolder IsNot Nothing
             lResult.CheckResult.TechNameOK = True
             If lFolder Is Nothing OrElse Not lResult.CheckResult.Authorized Then Return lResult
-            If lFolder("Parent").ToString() = "" Then Return Refused(lResult, AddMessage(peMsgList, "ROOT_FOLDER", lFolder("Text").ToString()))
+            If lFolder("Parent").ToString() = "" Then AddMessage(peMsgList, "ROOT_FOLDER", lFolder("Text").ToString()) : Return lResult
             DeleteFolderTree(piViewID, piFolderKey)
             Connection.Server.Save()
             lResult.CheckResult.OverallOK = True
@@ -645,7 +642,7 @@ Friend Class OSDataProvider70
             If lFolder Is Nothing OrElse Not lResult.CheckResult.Authorized Then Return lResult
             Dim lEntry As DataRow = FirstRow("FolderEntry", "Folder", piFolderObjKey, "ObjKey", piObjKey)
             lResult.CheckResult.ObjExists = lEntry IsNot Nothing
-            If lEntry Is Nothing Then Return Refused(lResult, AddMessage(peMsgList, "ENTRY_NOT_FOUND", lFolder("Text").ToString(), piObjKey))
+            If lEntry Is Nothing Then AddMessage(peMsgList, "ENTRY_NOT_FOUND", lFolder("Text").ToString(), piObjKey) : Return lResult
             lEntry.Table.Rows.Remove(lEntry)
             Connection.Server.Save()
             lResult.CheckResult.OverallOK = True
