@@ -142,10 +142,6 @@ Namespace Global.dramevel.bi.et.common.BExMsg
     Public Class BExMessages
         Inherits CollectionBase
 
-        Public Sub Add(ByVal pMessage As BExMessage)
-            List.Add(pMessage)
-        End Sub
-
         Public Sub Add(ByVal pType As BExMessageType, ByVal pText As String)
             List.Add(New BExMessage(pType, pText))
         End Sub
@@ -306,8 +302,6 @@ Namespace Global.dramevel.bi.et.common.BExControls
     Public Class BExControlsConst
         Public Enum EnumRegMode
             EnumRegNone = 0
-            EnumRegLoad = 1
-            EnumRegSave = 2
         End Enum
     End Class
 
