@@ -66,8 +66,8 @@ Imports System.Runtime.InteropServices
     End Sub
 
     ''' <summary>
-    ''' One Try covers all five types, so an exception stops the remaining registrations. A False
-    ''' result is only logged, and the loop goes on. Failures never reach setup.
+    ''' One Try covers all five types, so an exception stops the remaining registrations; it is
+    ''' logged and passed on, so setup fails. A False result is only logged, and the loop goes on.
     ''' </summary>
     Private Shared Sub RegisterComComponents()
 
@@ -142,6 +142,7 @@ Imports System.Runtime.InteropServices
             psLog.WriteEntry("Registration of OSD dll did not succeed", EventLogEntryType.Error, 1, 0S)
             Trace.WriteLine("Registration of OSD dll did not succeed")
             Trace.WriteLine("Exception:" & ex.ToString & vbCr & ex.StackTrace)
+            Throw
         End Try
     End Sub
 

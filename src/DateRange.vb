@@ -43,8 +43,8 @@ Friend Class OSDateSelection
 
         With vResult
             Try
-                ' The order matters. Any text containing '-' is handled by the closed-interval
-                ' parser, so hyphenated single dates never reach ParseSingleDate.
+                ' The order matters. Text with one '-' or a spaced " - " is a closed interval;
+                ' other hyphenated text, such as "<= 2024-01-31", goes on to the other parsers.
                 If ParseClosedInterval(piString, lDate1, lDate2) Then
                     '--- Closed interval
                     .DateFrom.Value = lDate1
@@ -74,9 +74,9 @@ Friend Class OSDateSelection
     End Function
 
     ''' <summary>
-    ''' Returns False only when there is no '-'. A single '-' splits the text. With several, the
-    ''' spaced " - " is the separator. For example, "2024-01-01 - 2024-01-31" splits at 10 into
-    ''' "2024-01-01" and "2024-01-31".
+    ''' Returns False when there is no '-', or several but no spaced " - ". A single '-' splits the
+    ''' text. With several, the spaced " - " is the separator. For example,
+    ''' "2024-01-01 - 2024-01-31" splits at 10 into "2024-01-01" and "2024-01-31".
     ''' </summary>
     Private Shared Function ParseClosedInterval(ByVal piString As String, ByRef poDateFrom As Date, ByRef poDateTo As Date) As Boolean
 
@@ -91,7 +91,7 @@ Friend Class OSDateSelection
                 lsStringTo = piString.Substring(lposMinus + 1).Trim
             Else
                 lposMinus = .IndexOf(" - ")
-                If lposMinus < 0 Then Throw New OSSyntaxException
+                If lposMinus < 0 Then Return False
                 lsStringFrom = piString.Substring(0, lposMinus).Trim
                 lsStringTo = piString.Substring(lposMinus + 3).Trim
             End If

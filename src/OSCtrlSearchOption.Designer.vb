@@ -6,6 +6,9 @@ Partial Class OSCtrlSearchOption
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing AndAlso mDateEditForm IsNot Nothing Then
+            mDateEditForm.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 

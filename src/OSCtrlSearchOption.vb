@@ -215,7 +215,12 @@ Friend Class OSCtrlSearchOption
             Dim lLocation As Point = Me.PointToScreen(New Point(.Left, .Bottom + 1))
 
             'Start edit as membervalue selection form...
-            mDateEditForm.DateSelection = OSDateSelection.CreateFromString(edtText.Text)
+            Try
+                mDateEditForm.DateSelection = OSDateSelection.CreateFromString(edtText.Text)
+            Catch ex As OSSyntaxException
+                ' Text that is no period opens the form with an empty selection.
+                mDateEditForm.DateSelection = Nothing
+            End Try
             If (mDateEditForm.Run(lLocation, Me.Width - .Left)) Then
                 .Text = mDateEditForm.DateSelection.ToString()
             End If

@@ -63,7 +63,7 @@ Friend Class OSDialog
         ' The dialog form is reused across calls, so the length and read-only settings must be set
         ' again on every call. Otherwise the previous call's settings would remain.
         If pServiceObjType = BExObjects.BExObjectType.InfoProviderStructure Then
-            OpenSaveDialog.edtName.MaxLength = 60
+            OpenSaveDialog.edtDescription.MaxLength = 60
             OpenSaveDialog.edtTechName.ReadOnly = True
         Else
             OpenSaveDialog.edtDescription.MaxLength = 32767

@@ -553,8 +553,8 @@ Friend Class OSDialogCtrl
 				CType(Me.ParentForm, OSDialogForm).HandleMessages(lMsgList, lStrMessage)
 				e.CancelEdit = True
 			End If
-			mListView.FullRowSelect = True
 		End If
+		mListView.FullRowSelect = True
 	End Sub
 
 #Region " Search view events: "

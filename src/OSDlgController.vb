@@ -681,6 +681,9 @@ Friend NotInheritable Class OSDlgController
             Catch ex As Exception
                 mMessageHandler.AddMessages(lMessages, True)
                 mMessageHandler.HandleException(ex)
+                ' Nothing was read: the folder's nodes stay uncached and the callback still ends
+                ' the request.
+                Return Nothing
             End Try
             mMessageHandler.AddMessages(lMessages, True)
 
@@ -1701,7 +1704,7 @@ Friend NotInheritable Class OSDlgController
     Private Sub SaveDisplayToRegistry(ByVal piDisplay As OSDisplayType, _
                                       ByVal piObjType As BExObjectType)
 
-        RegistrySet(cRegAppKey, GetRegKeyInitialDisplay(mContext.ObjectType), GetRegStringValueInitialDisplay(CurrentDisplay))
+        RegistrySet(cRegAppKey, GetRegKeyInitialDisplay(mContext.ObjectType), GetRegStringValueInitialDisplay(piDisplay))
 
     End Sub
 

@@ -338,6 +338,10 @@ Friend Class OSFormCreateReference
       Exit Sub
     End If
 
+    ' Expanding reads the folder's children first if they are still unread, so the new folder
+    ' joins them and does not take the place of the read.
+    mTree.SelectedNode.Expand()
+
     Me.Cursor = Cursors.WaitCursor
 
     Dim lNewFolder As OSNodeData = mDataProv.CreateFolder(lCurView, lSelFd.RoleKey, _
@@ -497,6 +501,7 @@ Friend Class OSFormCreateReference
       e.CancelEdit = True
     Else
       lMsgText = ""
+      DirectCast(e.Node.Tag, OSNodeData).Text = e.Label
     End If
 
     HandleMessages(lMsgList, lMsgText)

@@ -655,7 +655,7 @@ Friend Class OSGlobal
             ' Lock object for connection access. While connected this is the connection object
             ' itself, so every lock on the connection is serialized with this one.
             Static sDummy As New ArrayList
-            sDummy.Add(42)
+            If sDummy.Count = 0 Then sDummy.Add(42)
             ' The returned object changes when the connection state changes, so a lock taken
             ' before connecting does not exclude one taken after.
             If Communication.CommunicationFactory.Connected Then

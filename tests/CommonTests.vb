@@ -63,7 +63,8 @@ Public Class CommonTests
         Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & lFolder)
         Try
             Dim lInstaller As New BExInstaller()
-            lInstaller.Install()
+            ' The failure reaches setup.
+            Assert.ThrowsAny(Of Exception)(Sub() lInstaller.Install())
         Finally
             Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
         End Try

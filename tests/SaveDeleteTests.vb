@@ -73,6 +73,24 @@ Public Class SaveDeleteTests
     End Sub
 
     <Fact>
+    Public Sub NewFolderJoinsTheUnreadSubfoldersOfItsParent()
+        Assert.True(Session.LogOn())
+        Dim lServices As IOSServicesProvider = OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
+        Dim lNames As String() = Nothing
+        Dim lResult As OSCreateFolderRefResult = Session.DriveDialog(Of OSFormCreateReference, OSCreateFolderRefResult)( _
+            Function() lServices.CreateObjectRefInFolder(BExObjectType.Xcelsius, "XC_DASH02", "Finance Dashboard", OSFolderView.Favorites), _
+            Sub(f)
+                Dim lReports As TreeNode = f.mTree.Nodes(0).Nodes(0)
+                f.mTree.SelectedNode = lReports
+                f.btnNewFolder.PerformClick()
+                lNames = lReports.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+                f.btnCancel.PerformClick()
+            End Sub)
+        Assert.True(lResult.FolderCreated)
+        Assert.Equal({"Monthly", "New Folder"}, lNames)
+    End Sub
+
+    <Fact>
     Public Sub DeleteChecksThenDeletesWithEntriesAndHistory()
         Assert.True(Session.LogOn())
         Dim lServices As IOSServicesProvider = OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
