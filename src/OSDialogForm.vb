@@ -831,7 +831,7 @@ Partial Friend Class OSDialogForm
     End Sub
 
     Private Sub HandleObjectExistsError(ByVal piObjTechName As String, ByVal piMessages As BExMsg.BExMessages)
-        Dim lCaptionText As String = OSGlobal.TextPool("104", "There is Already An Object With The Technical Name '&1'.", piObjTechName) + Chr(13) + Chr(10) + OSGlobal.TextPool("105", "Please Enter a Different Name.")
+        Dim lCaptionText As String = OSGlobal.TextPool("104", "There is Already An Object With The Technical Name '&1'.", piObjTechName) + vbCrLf + OSGlobal.TextPool("105", "Please Enter a Different Name.")
 
         Try
             OSGlobal.HandleMessages(piMessages, lCaptionText, "", Me)
@@ -1055,7 +1055,7 @@ Partial Friend Class OSDialogForm
         mPathDropDown.AccessibleRole = AccessibleRole.ComboBox
         mPathTreeView.Indent = 10
         mPathTreeView.ImageList = BExSharedImageList.SmallImageList
-        mPathTreeView.ImageIndex = 43
+        mPathTreeView.ImageIndex = BExSharedImageList.ImagePosition.Folder
 
 
         mViewSelector.SmallImageView = False
@@ -1389,7 +1389,7 @@ Partial Friend Class OSDialogForm
         Dim lTreeNode As New TreeNode
         lTreeNode.Tag = pFolderInfo
         lTreeNode.Text = OSGlobal.GetNodeDisplayText(pFolderInfo.NodeData, OSNodeDataComponent.ObjectSelf, mController.CurrentDisplay)
-        lTreeNode.ImageIndex = 43
+        lTreeNode.ImageIndex = BExSharedImageList.ImagePosition.Folder
         lTreeNode.SelectedImageIndex = lTreeNode.ImageIndex
 
         Return lTreeNode
@@ -1472,7 +1472,7 @@ Partial Friend Class OSDialogForm
         ' When sub-types are selectable, the list starts with "(All)" followed by each
         ' sub-type. Otherwise it holds just the object type.
         If Controller.Context.SelectableSubObjectTypes.Length > 0 Then
-            AddSubTypeItem(0)
+            AddSubTypeItem(BExObjectType.All)
             Dim lSubObjType As BExObjectType
             For Each lSubObjType In Controller.Context.SelectableSubObjectTypes
                 AddSubTypeItem(lSubObjType)
@@ -1496,8 +1496,8 @@ Partial Friend Class OSDialogForm
     End Sub
 
     Private Sub AddSubTypeItem(ByVal piObjType As BExObjectType)
-        ' A value of 0 stands for the "(All)" entry, which takes list position 0.
-        If piObjType = 0 Then
+        ' All stands for the "(All)" entry, which takes list position 0.
+        If piObjType = BExObjectType.All Then
             cbxType.Items.Add(OSGlobal.TextPool("074", "(All)"))
         Else
             Dim lObjTypeInfo As OSObjTypeInfo = mController.ObjTypeInfo(piObjType)
@@ -1515,7 +1515,7 @@ Partial Friend Class OSDialogForm
     ''' that clears the combo box selection.
     ''' </summary>
     Private Function GetIndexFromSubType(ByVal piObjType As BExObjectType) As Integer
-        If piObjType = 0 Then Return 0
+        If piObjType = BExObjectType.All Then Return 0
         For lIndex As Integer = 1 To mController.Context.SelectableSubObjectTypes.Length
             If mController.Context.SelectableSubObjectTypes(lIndex - 1) = piObjType Then
                 Return lIndex
@@ -1531,7 +1531,7 @@ Partial Friend Class OSDialogForm
             Return mController.Context.ObjectType
         Else
             If piIndex = 0 Then
-                Return 0
+                Return BExObjectType.All
             Else
                 Return mController.Context.SelectableSubObjectTypes(piIndex - 1)
             End If

@@ -103,7 +103,7 @@ Friend Class OSDialogFormWhereUsed
          End If
       Next
 
-      lImgIndex = 43
+      lImgIndex = dramevel.bi.et.common.BExSharedImageList.ImagePosition.Folder
 
       'must be new entry type (not fixed)
       If pEntry.ObjType = ObjectType.NotDefined Then

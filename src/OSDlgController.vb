@@ -39,7 +39,7 @@ Friend NotInheritable Class OSDlgController
     Private mSelectedNode As OSNodeData
 
     ''' <summary>
-    ''' 0 means all selectable subtypes.
+    ''' All means all selectable subtypes.
     ''' </summary>
     Private mSelectedSubObjType As BExObjectType
 
@@ -113,11 +113,11 @@ Friend NotInheritable Class OSDlgController
 
         mSelectedNode = Nothing
 
-        ' With several selectable subtypes the selection starts at 0, which
-        ' SelectedSubObjTypeIsAll treats as "all". Otherwise the service object type is used.
+        ' With several selectable subtypes the selection starts at All, which
+        ' SelectedSubObjTypeIsAll tests for. Otherwise the service object type is used.
         ' SelectableSubObjectTypes must not be Nothing here.
         If mContext.SelectableSubObjectTypes.Length > 1 Then
-            mSelectedSubObjType = CType(0, BExObjectType)
+            mSelectedSubObjType = BExObjectType.All
         Else
             mSelectedSubObjType = mContext.ObjectType
         End If
@@ -1084,7 +1084,7 @@ Friend NotInheritable Class OSDlgController
 
     Public ReadOnly Property SelectedSubObjTypeIsAll() As Boolean
         Get
-            Return SelectedSubObjType = 0
+            Return SelectedSubObjType = BExObjectType.All
         End Get
     End Property
 
@@ -1099,9 +1099,9 @@ Friend NotInheritable Class OSDlgController
 
             lObjType = SelectedSubObjType
 
-            ' Type 0, "all", searches only on the attributes common to every selectable
+            ' All searches only on the attributes common to every selectable
             ' subtype.
-            If lObjType = 0 Then
+            If lObjType = BExObjectType.All Then
                 Return CommonSearchAttributes
             Else
                 Return Me.ObjTypeInfo(lObjType).SearchAttributes

@@ -93,7 +93,7 @@ Friend Class OSFormCreateReference
     btnDeleteFolder.ImageList = BExSharedImageList.SmallImageList
     btnDeleteFolder.ImageIndex = 10
     mTree.ImageList = BExSharedImageList.SmallImageList
-    mTree.ImageIndex = 43
+    mTree.ImageIndex = BExSharedImageList.ImagePosition.Folder
 
     mDummyReadChildText = OSGlobal.TextPool("018", "Data is being read...")
 
@@ -197,7 +197,7 @@ Friend Class OSFormCreateReference
     Dim lParent As TreeNode = Nothing
     If Not (piFolder Is Nothing) AndAlso piFolder.IsFolder Then
       Dim lFP As OSNodeData
-      Dim lNewChild As New TreeNode(piFolder.Text, 43, 43)
+      Dim lNewChild As New TreeNode(piFolder.Text, BExSharedImageList.ImagePosition.Folder, BExSharedImageList.ImagePosition.Folder)
       AddDummyReadDataChild(lNewChild)
       lNewChild.Tag = piFolder
       If mAllTreeNodes.ContainsKey(piFolder.ParentID) Then
