@@ -251,7 +251,7 @@ Friend Class OSDialogCtrl
 		If Not mController Is Nothing AndAlso mController.ShowProperties Then
 			' The list takes its share of the panel: 400 * 0.5 = 200, and the properties area
 			' gets the rest.
-			mListView.Width = CType(Convert.ToInt16(pnlNodeInfoArea.Width * mListWidthShare), Integer)
+			mListView.Width = Convert.ToInt16(pnlNodeInfoArea.Width * mListWidthShare)
 			pnlPropArea.Visible = True
 		Else
 			mListView.Width = pnlNodeInfoArea.Width
@@ -380,7 +380,7 @@ Friend Class OSDialogCtrl
 
 		For Each lvItem In mListView.Items
 			If lvItem.Tag Is piNodeData Then
-				lvItem.Text = OSGlobal.GetNodeDisplayText(CType(piNodeData, OSNodeData), OSNodeDataComponent.ObjectSelf, mController.CurrentDisplay)
+				lvItem.Text = OSGlobal.GetNodeDisplayText(piNodeData, OSNodeDataComponent.ObjectSelf, mController.CurrentDisplay)
 				Exit Sub
 			End If
 		Next
@@ -636,7 +636,7 @@ Friend Class OSDialogCtrl
 		If mSplitterMove Then
 			If e.X <> 0 Then
 				mListView.Width = mListView.Width + e.X
-				mListWidthShare = CType((mListView.Width / pnlNodeInfoArea.Width), Double)
+				mListWidthShare = mListView.Width / pnlNodeInfoArea.Width
 				RealignPropArea()
 			End If
 		End If
@@ -714,9 +714,9 @@ Friend Class OSDialogCtrl
 		For Each lProp In piProps
 			If lProp.Text <> "" OrElse lProp.Key <> "" Then
 				If lProp.Text <> "" Then
-					lTotalString = lTotalString & CType(lProp.Text, String).TrimEnd
+					lTotalString = lTotalString & lProp.Text.TrimEnd
 				ElseIf lProp.Key <> "" Then
-					lTotalString = lTotalString & CType(lProp.Key, String).TrimEnd
+					lTotalString = lTotalString & lProp.Key.TrimEnd
 				End If
 				If lTotalString.Substring(lTotalString.Length - 1, 1) <> ":" Then lTotalString = lTotalString & ":"
 				lTotalString = lTotalString & " " & lProp.ValueAsString() & Environment.NewLine
@@ -1145,7 +1145,7 @@ Friend Class OSDialogCtrl
 			mListView.ListViewItemSorter = Nothing
 		Else
 			mListView.ListViewItemSorter = Me
-			mListView.Sorting = CType(mSortOrder, SortOrder)
+			mListView.Sorting = mSortOrder
 		End If
 
 		mListView.Sort()		' Sort according to Sorting property
@@ -1294,8 +1294,8 @@ Friend Class OSDialogCtrl
                    ' Initial widths add up to mcAllColsWidth: (460 - 110) * 0.6 = 210 for the
                    ' name and 350 * 0.4 = 140 for the info provider. The number of columns made
                    ' here decides what GetSortByFromColIndex maps column 1 to.
-                   .Add(OSGlobal.TextPool("068", "Name"), CType(Convert.ToInt16((mcAllColsWidth - mcLastChangedColWidth) * 0.6), Integer), HorizontalAlignment.Left)
-                   .Add(OSGlobal.TextPool("020", "Info Provider"), CType(Convert.ToInt16((mcAllColsWidth - mcLastChangedColWidth) * 0.4), Integer), HorizontalAlignment.Left)
+                   .Add(OSGlobal.TextPool("068", "Name"), Convert.ToInt16((mcAllColsWidth - mcLastChangedColWidth) * 0.6), HorizontalAlignment.Left)
+                   .Add(OSGlobal.TextPool("020", "Info Provider"), Convert.ToInt16((mcAllColsWidth - mcLastChangedColWidth) * 0.4), HorizontalAlignment.Left)
                    .Add(OSGlobal.TextPool("021", "Last Changed"), mcLastChangedColWidth, HorizontalAlignment.Left)
                Else                                         ' Attibute not supported or shouldn't be shown
                    .Add(OSGlobal.TextPool("068", "Name"), 350, HorizontalAlignment.Left)
@@ -1324,8 +1324,8 @@ Friend Class OSDialogCtrl
 				lw = mListView.Columns(0).Width + mListView.Columns(1).Width
 
 				' calculate colwith in percent of total width and convert it to the number
-				mListView.Columns(0).Width = CType(Convert.ToInt16((((mListView.Width - mcLastChangedColWidth - 6) * mListView.Columns(0).Width) / lw)), Integer)
-				mListView.Columns(1).Width = CType(Convert.ToInt16((((mListView.Width - mcLastChangedColWidth - 6) * mListView.Columns(1).Width) / lw)), Integer)
+				mListView.Columns(0).Width = Convert.ToInt16(((mListView.Width - mcLastChangedColWidth - 6) * mListView.Columns(0).Width) / lw)
+				mListView.Columns(1).Width = Convert.ToInt16(((mListView.Width - mcLastChangedColWidth - 6) * mListView.Columns(1).Width) / lw)
 				mListView.Columns(2).Width = mcLastChangedColWidth
 
 			Else

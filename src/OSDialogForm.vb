@@ -408,7 +408,7 @@ Partial Friend Class OSDialogForm
             ' Characters below code 32 are removed and everything else is kept. For example,
             ' "Sales" & vbTab & "2020" & vbCrLf becomes "Sales2020".
             If lChar >= Chr(32) Then
-                lString &= CType(lChar, String)
+                lString &= lChar
             Else
                 lOmittedCharacter = True
             End If
@@ -712,7 +712,7 @@ Partial Friend Class OSDialogForm
     End Sub
 
     Private Sub cbxType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxType.SelectedIndexChanged
-        mController.SelectedSubObjType() = GetSubTypeFromIndex(cbxType.SelectedIndex)
+        mController.SelectedSubObjType = GetSubTypeFromIndex(cbxType.SelectedIndex)
     End Sub
 
     Private Sub mInitTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mInitTimer.Tick
@@ -1066,12 +1066,12 @@ Partial Friend Class OSDialogForm
         mViewSelector.ForeColor = SystemColors.ControlText
 
 
-        mViewSelector.HighlightItemColor = System.Drawing.Color.FromArgb(CType(CType(182, Byte), Integer), CType(CType(189, Byte), Integer), CType(CType(210, Byte), Integer))
+        mViewSelector.HighlightItemColor = System.Drawing.Color.FromArgb(182, 189, 210)
         mViewSelector.HighlightTextColor = System.Drawing.SystemColors.ControlText
-        mViewSelector.SelectingItemColor = System.Drawing.Color.FromArgb(CType(CType(133, Byte), Integer), CType(CType(146, Byte), Integer), CType(CType(181, Byte), Integer))
-        mViewSelector.SelectedItemColor = System.Drawing.Color.FromArgb(CType(CType(212, Byte), Integer), CType(CType(213, Byte), Integer), CType(CType(216, Byte), Integer))
+        mViewSelector.SelectingItemColor = System.Drawing.Color.FromArgb(133, 146, 181)
+        mViewSelector.SelectedItemColor = System.Drawing.Color.FromArgb(212, 213, 216)
         mViewSelector.SelectedTextColor = System.Drawing.SystemColors.ControlText
-        mViewSelector.SelectedHighlightItemColor = System.Drawing.Color.FromArgb(CType(CType(133, Byte), Integer), CType(CType(146, Byte), Integer), CType(CType(181, Byte), Integer))
+        mViewSelector.SelectedHighlightItemColor = System.Drawing.Color.FromArgb(133, 146, 181)
         If Not mViewSelector.ThemesEnabled Then
             mViewSelector.SelectingTextColor = System.Drawing.SystemColors.HighlightText
             mViewSelector.SelectedHighlightTextColor = System.Drawing.SystemColors.HighlightText
@@ -1461,8 +1461,8 @@ Partial Friend Class OSDialogForm
         If (Controller.Context.ObjectType = CType(38, BExObjectType)) Or (Controller.Context.ObjectType = BExObjectType.Workbook) Then
             edtTechName.MaxLength = 25
         End If
-        lblTechName.Visible() = mController.ObjTypeInfo.HasTechName
-        edtTechName.Visible() = mController.ObjTypeInfo.HasTechName
+        lblTechName.Visible = mController.ObjTypeInfo.HasTechName
+        edtTechName.Visible = mController.ObjTypeInfo.HasTechName
         edtTechName.RestrictionMode = BExControls.IBExBCRestriction.BExBCRestrictionMode.BCStartingLetter Or _
                                       BExControls.IBExBCRestriction.BExBCRestrictionMode.BCNoSpaces Or _
                                       BExControls.IBExBCRestriction.BExBCRestrictionMode.BCSimpleSearchableName
@@ -2114,9 +2114,9 @@ Partial Friend Class OSDialogForm
 
             If Not lLastSearchParams Is Nothing Then
                 If lLastSearchParams.SearchObjTypes.Length <> 1 Then
-                    mController.SelectedSubObjType() = BExObjectType.All
+                    mController.SelectedSubObjType = BExObjectType.All
                 Else
-                    mController.SelectedSubObjType() = lLastSearchParams.SearchObjTypes(0)
+                    mController.SelectedSubObjType = lLastSearchParams.SearchObjTypes(0)
                 End If
             End If
 

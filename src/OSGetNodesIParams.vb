@@ -130,9 +130,9 @@ Friend Class OSGetNodesIParams
             lKey = mObjectType.ToString & "." & mMode.ToString & "." & _
                                     mViewID.ToString & "."
             ' Nothing and "" give the same key, so they count as equal.
-            If mNodeID IsNot Nothing Then lKey &= mNodeID.ToString
+            If mNodeID IsNot Nothing Then lKey &= mNodeID
             lKey &= ";"
-            If mObjKey IsNot Nothing Then lKey &= mObjKey.ToString
+            If mObjKey IsNot Nothing Then lKey &= mObjKey
             lKey &= ";"
             ' The order of the sub-types matters: the same types in another order make another
             ' key.
