@@ -56,9 +56,7 @@ Friend Class OSContext
     Public Function Clone() As OSContext
         ' The clone is shallow: it shares Connection, DataProv and the SelectableSubObjectTypes
         ' array with the original.
-        Dim lContext As OSContext = CType(MemberwiseClone(), OSContext)
-
-        Return lContext
+        Return CType(MemberwiseClone(), OSContext)
     End Function
 
     '-----------------------------

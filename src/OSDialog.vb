@@ -52,12 +52,6 @@ Friend Class OSDialog
      Optional ByRef peMessages As BExMsg.BExMessages = Nothing _
      ) As OSOpenResult Implements IOSServicesProvider.OpenObject
 
-        If Not pSelectableSubObjTypes Is Nothing Then
-            Dim o1 As BExObjects.BExObjectType
-            For Each o1 In pSelectableSubObjTypes
-            Next
-        End If
-
         Dim OSContextOpen As OSContext = New OSContext(Communication.CommunicationFactory.SAPConnection, OSMode.Open, pServiceObjType, mDataProv, pSelectableSubObjTypes, mEnableFavorites, mB4HANA)
         mDataProv.ClearServerMessageHandler()
         ' The dialog form is reused across calls, so the length and read-only settings must be set

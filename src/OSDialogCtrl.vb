@@ -396,18 +396,14 @@ Friend Class OSDialogCtrl
 
 		SyncLock Me
 
-			Dim curTime As System.Int32
 			Dim saveCursor As System.Windows.Forms.Cursor
 
-			curTime = System.Environment.TickCount
 			saveCursor = Me.Cursor
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
 			UpdateNodesDisplay(piNodes)
 
 			Me.Cursor = saveCursor
-
-			Dim delay As Double = (System.Environment.TickCount - curTime) / 1000
 		End SyncLock
 
 	End Sub

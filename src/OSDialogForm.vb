@@ -429,7 +429,6 @@ Partial Friend Class OSDialogForm
     ''' </summary>
     Private Sub CloseInt()
         Me.Close()
-        Return
     End Sub
 
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
@@ -2149,8 +2148,6 @@ Partial Friend Class OSDialogForm
         Catch ex As Exception
 
         End Try
-
-        Dim dbg As Control = Me.ActiveControl
 
     End Sub
 

@@ -146,18 +146,16 @@ Friend NotInheritable Class OSDlgController
         ' allowed in context classes
         ' For the later created subobjtype object data structures, the ObjTypeInfo
         ' must be initialized here
-        Dim lObjTypeInfo As OSObjTypeInfo
-
         ' The results are discarded. The calls are made only so that GetObjTypeInfo prepares
         ' each type.
-        lObjTypeInfo = mDataProv.GetObjTypeInfo(piServiceObjType)
+        mDataProv.GetObjTypeInfo(piServiceObjType)
 
         If piSubObjTypes Is Nothing Then
             Exit Sub
         End If
 
         For Each lObjType As BExObjectType In piSubObjTypes
-            lObjTypeInfo = mDataProv.GetObjTypeInfo(lObjType)
+            mDataProv.GetObjTypeInfo(lObjType)
         Next
 
     End Sub
@@ -414,7 +412,6 @@ Friend NotInheritable Class OSDlgController
     Public Function ClearHistory(ByRef peMsgList As BExMessages) As Boolean
 
         Dim lRetVal As Boolean
-        Dim lViewID As String
 
         ' Without server support, False is returned with no call made and peMsgList untouched.
         If Not SupportsClearHistory Then
@@ -422,8 +419,6 @@ Friend NotInheritable Class OSDlgController
         End If
 
         lRetVal = False
-
-        lViewID = CurrentFolderInfo.ViewID
 
         RaiseEvent SyncReadStarted(Me)
         ' History is cleared for every selectable subtype when there are any, and otherwise
@@ -1478,10 +1473,9 @@ Friend NotInheritable Class OSDlgController
         End Sub
 
         Sub Callback(ByVal ar As IAsyncResult)
-            Dim lNodesTable As OSNodesTable
             ' The returned table is not used. Readers get the nodes from the cache through
             ' ReadFolderNodesFromCache.
-            lNodesTable = mCall.EndInvoke(ar)
+            mCall.EndInvoke(ar)
             mCallback.Invoke(mFolderInfo)
         End Sub
     End Class

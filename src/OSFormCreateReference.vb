@@ -540,7 +540,6 @@ Friend Class OSFormCreateReference
 #End Region
 
   Private Function CmdGetFolders(ByVal piParentID As String, ByRef peMessages As BExMessages) As OSNodesTable
-    Dim lRC As OSNodesTable
     Dim lParams As New OSGetNodesIParams(mObjType, OSMode.Save, mViewID, piParentID)
     Dim lFavRoot As OSNodeData = Nothing
     Dim lEParams As OSGetNodesEParams = Nothing
@@ -559,8 +558,7 @@ Friend Class OSFormCreateReference
       lEParams.NodesTable.Insert(0, lFavRoot)
     End If
 
-    lRC = lEParams.NodesTable
-    Return lRC
+    Return lEParams.NodesTable
   End Function
 
   Private Function TextExistsInCurrentView(ByVal piObjText As String) As Boolean
@@ -600,20 +598,15 @@ Friend Class OSFormCreateReference
   End Function
 
   Private Function CmdCreateFolderEntry(ByVal piParentFolderKey As String, ByRef peMsgList As BExMessages) As Boolean
-    Dim lResult As Boolean = Not mDataProv.CreateFolderEntry(mViewID, mObjType, mObjKey, mObjText, piParentFolderKey, peMsgList) Is Nothing
-
-    Return lResult
+    Return Not mDataProv.CreateFolderEntry(mViewID, mObjType, mObjKey, mObjText, piParentFolderKey, peMsgList) Is Nothing
   End Function
 
 
   Private Function CmdRenameSelectedFolder(ByVal piNewName As String, _
                        ByRef peMsgList As BExMessages) As Boolean
-    Dim lResult As Boolean
     ' SelectedFolder is not Nothing here, because label editing is only enabled for a selected
     ' non-root folder.
-    lResult = mDataProv.RenameFolder(mViewID, SelectedFolder.RoleKey, piNewName, peMsgList)
-
-    Return lResult
+    Return mDataProv.RenameFolder(mViewID, SelectedFolder.RoleKey, piNewName, peMsgList)
   End Function
 
 End Class

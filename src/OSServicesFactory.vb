@@ -7,8 +7,7 @@ Public Class OSServicesFactory
             ' Created on first use and then shared by every caller for the life of the process,
             ' together with its state such as B4HANA.
             If sSrv70 Is Nothing Then
-                Dim lPS As OSDataProvider70 = New OSDataProvider70()
-                sSrv70 = New OSDialog(lPS)
+                sSrv70 = New OSDialog(New OSDataProvider70())
             End If
             Return sSrv70
         End Get
