@@ -114,12 +114,12 @@ Friend Class OSDateSelection
     ''' </summary>
     Private Shared Function ParseOpenInterval(ByVal piString As String, ByRef poDate As Date, ByRef poDateIsTo As Boolean) As Boolean
 
-        Dim lposLeZeHa, lposGreZeHa As Integer
+        Dim lposLessEqual, lposGreaterEqual As Integer
         Dim lsString As String
 
         With piString
-            lposLeZeHa = .IndexOf("<=")
-            If lposLeZeHa = 0 Then
+            lposLessEqual = .IndexOf("<=")
+            If lposLessEqual = 0 Then
                 '--- Open interval (upper bound)
                 lsString = piString.Substring(2).Trim
                 Try
@@ -129,11 +129,11 @@ Friend Class OSDateSelection
                 End Try
                 poDateIsTo = True
                 Return True
-            ElseIf lposLeZeHa > 0 Then
+            ElseIf lposLessEqual > 0 Then
                 Throw New OSSyntaxException
             Else
-                lposGreZeHa = .IndexOf(">=")
-                If lposGreZeHa = 0 Then
+                lposGreaterEqual = .IndexOf(">=")
+                If lposGreaterEqual = 0 Then
                     '--- Open interval (lower bound)
                     lsString = piString.Substring(2).Trim
                     Try
@@ -143,7 +143,7 @@ Friend Class OSDateSelection
                     End Try
                     poDateIsTo = False
                     Return True
-                ElseIf lposGreZeHa > 0 Then
+                ElseIf lposGreaterEqual > 0 Then
                     Throw New OSSyntaxException
                 Else
                     Return False

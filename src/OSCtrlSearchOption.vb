@@ -13,7 +13,7 @@ Friend Class OSCtrlSearchOption
 
 #Region "Data"
 
-    Private Const gcVSpace As Integer = 8
+    Private Const gcHSpace As Integer = 8
     Private Const gcHeight As Integer = 21
     Private Const gcRatio As Double = 0.5
 
@@ -285,10 +285,10 @@ Friend Class OSCtrlSearchOption
 
         ' Width 296 gives (296 - 8) * 0.5 = 144 for the list, so the field sits at 152 and is 144
         ' wide. Convert.ToInt32 rounds halves to even, so 144.5 becomes 144.
-        lCbxWidth = Convert.ToInt32((Me.Width - gcVSpace) * gcRatio)
+        lCbxWidth = Convert.ToInt32((Me.Width - gcHSpace) * gcRatio)
         cbxAttribute.Width = lCbxWidth
-        edtText.Left = cbxAttribute.Width + gcVSpace
-        edtText.Width = Me.Width - gcVSpace - cbxAttribute.Width
+        edtText.Left = cbxAttribute.Width + gcHSpace
+        edtText.Width = Me.Width - gcHSpace - cbxAttribute.Width
 
         ' This forces a single-line height of 21 over the designer's 48.
         Me.Height = gcHeight 'as it goes off screen if it is 3 lines...

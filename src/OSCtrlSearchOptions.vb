@@ -10,7 +10,7 @@ Friend Class OSCtrlSearchOptions
 
 #Region "Constants"
 
-    Private Const gcHSpace As Integer = 6
+    Private Const gcVSpace As Integer = 6
 
 #End Region
 
@@ -66,7 +66,7 @@ Friend Class OSCtrlSearchOptions
             Else
                 lControl.Top = lPreviousControl.Top + _
                                lPreviousControl.Height + _
-                               gcHSpace
+                               gcVSpace
             End If
 
             Me.Controls.Add(lControl)

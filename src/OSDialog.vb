@@ -86,7 +86,7 @@ Friend Class OSDialog
             Return Nothing
         End If
 
-        Dim OSContextOpen As OSContext = New OSContext(Communication.CommunicationFactory.SAPConnection, OSMode.Save, pObjectType, mDataProv, Nothing, mEnableFavorites, mB4HANA)
+        Dim OSContextSave As OSContext = New OSContext(Communication.CommunicationFactory.SAPConnection, OSMode.Save, pObjectType, mDataProv, Nothing, mEnableFavorites, mB4HANA)
         mDataProv.ClearServerMessageHandler()
 
         If pObjectType = BExObjects.BExObjectType.InfoProviderStructure Then
@@ -97,7 +97,7 @@ Friend Class OSDialog
             OpenSaveDialog.edtTechName.ReadOnly = False
         End If
 
-        OpenSaveDialog.RunDialog(OSContextOpen, pParentForm, pTechName, pText, pDlgTitle)
+        OpenSaveDialog.RunDialog(OSContextSave, pParentForm, pTechName, pText, pDlgTitle)
         Return OpenSaveDialog.SaveResult
     End Function
 

@@ -342,7 +342,7 @@ Partial Friend Class OSDialogForm
 
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Dim lDoNotCloseDialog As Boolean = False
+        Dim lOverwrite As Boolean = False
 
         ' With a folder selected, OK opens that folder instead of finishing the dialog.
         ' UpdateOKButtonText labels the button Open for this case.
@@ -381,12 +381,11 @@ Partial Friend Class OSDialogForm
                     End If
                 ElseIf Me.Mode = OSMode.Save Then
                     DeleteControlCharacters(edtDescription.Text)
-                    ' lDoNotCloseDialog is set by CheckSave to the overwrite flag, and it is
-                    ' passed on to CreateSaveResult.
-                    If CheckSave(lDoNotCloseDialog) Then
+                    ' CheckSave sets lOverwrite, and it is passed on to CreateSaveResult.
+                    If CheckSave(lOverwrite) Then
                         CloseInt()
                         Application.DoEvents()
-                        mSaveResult = CreateSaveResult(lDoNotCloseDialog)
+                        mSaveResult = CreateSaveResult(lOverwrite)
                         ' After a save, the next RunDialog reuses this form and refreshes the
                         ' current view in InitWithoutData.
                         mNeedsRefresh = True
@@ -550,13 +549,13 @@ Partial Friend Class OSDialogForm
     End Sub
 
 
-    Private Sub mDialogControl_DblClickOnNode(ByVal pNodeData As OSNodeData) Handles mDialogCtrl.DblClickOnNode
-        mDialogControl_SelectionChanged(pNodeData)
+    Private Sub mDialogCtrl_DblClickOnNode(ByVal pNodeData As OSNodeData) Handles mDialogCtrl.DblClickOnNode
+        mDialogCtrl_SelectionChanged(pNodeData)
         btnOK_Click(Nothing, Nothing)
     End Sub
 
 
-    Private Sub mDialogControl_SelectionChanged(ByVal piNodeData As OSNodeData) Handles mDialogCtrl.SelectionChanged
+    Private Sub mDialogCtrl_SelectionChanged(ByVal piNodeData As OSNodeData) Handles mDialogCtrl.SelectionChanged
         mController.SelectedNode = piNodeData
 
         ' Properties are not fetched on every selection change. The 500 ms timer fires once,
@@ -1217,18 +1216,18 @@ Partial Friend Class OSDialogForm
         If pPath.Count = 0 Then Exit Sub
 
         If pPath.Count = 1 Then
-            Dim lCurrent1 As OSFolderInfo
-            lCurrent1 = CType(pPath.Item(1), OSFolderInfo)
-            Dim lMenItem As New MenuItem(lCurrent1.NodeData.Text, _
+            Dim lRootFolder As OSFolderInfo
+            lRootFolder = CType(pPath.Item(1), OSFolderInfo)
+            Dim lMenItem As New MenuItem(lRootFolder.NodeData.Text, _
                                     New EventHandler(AddressOf OnGotoFolderMenuClick))
-            lMenItem.Checked = lCurrent1 Is mController.CurrentFolderInfo
+            lMenItem.Checked = lRootFolder Is mController.CurrentFolderInfo
             cmGoto.MenuItems.Add(lMenItem)
-            mGotoFolderMenuItemTags.Add(lMenItem, lCurrent1)
+            mGotoFolderMenuItemTags.Add(lMenItem, lRootFolder)
         Else
-            Dim lCurrent2 As OSFolderInfo
-            lCurrent2 = CType(pPath.Item(1), OSFolderInfo)
-            Dim lRootMenItem As New MenuItem(lCurrent2.NodeData.Text)
-            lRootMenItem.Checked = lCurrent2 Is mController.CurrentFolderInfo
+            Dim lRootFolder As OSFolderInfo
+            lRootFolder = CType(pPath.Item(1), OSFolderInfo)
+            Dim lRootMenItem As New MenuItem(lRootFolder.NodeData.Text)
+            lRootMenItem.Checked = lRootFolder Is mController.CurrentFolderInfo
             cmGoto.MenuItems.Add(lRootMenItem)
             Dim lCurrent As OSFolderInfo
             For Each lCurrent In pPath
@@ -1681,7 +1680,7 @@ Partial Friend Class OSDialogForm
         If lCheckResult.ObjExists Then
             If lOverwriteSelectedObject Then
 
-                Dim lMustNotDelete As Boolean = False
+                Dim lOverwriteConfirmed As Boolean = False
 
                 '8) authorized ?
                 lMessages = Nothing
@@ -1706,9 +1705,9 @@ Partial Friend Class OSDialogForm
                         If Not OSGlobal.QueryOverwriteObject(Me, lDisplayText, lCheckDeleteResult.WhereUsedList) Then
                             Return False
                         End If
-                        ' lMustNotDelete records that the user has already confirmed, so the
-                        ' second overwrite query is skipped.
-                        lMustNotDelete = True
+                        ' The user has already confirmed, so the second overwrite query is
+                        ' skipped.
+                        lOverwriteConfirmed = True
                     Else
                         OSGlobal.MsgErrorAndWhereUsedList(Me, lCheckDeleteResult.WhereUsedList, "", lDisplayText, True)
                         Return False
@@ -1727,7 +1726,7 @@ Partial Friend Class OSDialogForm
 
                 ' When the where-used query was not shown, the user still has to confirm the
                 ' overwrite once.
-                If Not lMustNotDelete AndAlso Not OSGlobal.QueryOverwriteObject(Me, lDisplayText, Nothing) Then
+                If Not lOverwriteConfirmed AndAlso Not OSGlobal.QueryOverwriteObject(Me, lDisplayText, Nothing) Then
                     Return False
                 Else
                     peOverwrite = True

@@ -196,7 +196,7 @@ Friend Class OSFormCreateReference
                 Optional ByVal piEditLabel As Boolean = False)
     Dim lParent As TreeNode = Nothing
     If Not (piFolder Is Nothing) AndAlso piFolder.IsFolder Then
-      Dim lFP As OSNodeData
+      Dim lParentFolder As OSNodeData
       Dim lNewChild As New TreeNode(piFolder.Text, BExSharedImageList.ImagePosition.Folder, BExSharedImageList.ImagePosition.Folder)
       AddDummyReadDataChild(lNewChild)
       lNewChild.Tag = piFolder
@@ -212,14 +212,14 @@ Friend Class OSFormCreateReference
       Else
         RemoveDummyReadDataChild(lParent)
         lParent.Nodes.Add(lNewChild)
-        lFP = DirectCast(lParent.Tag, OSNodeData)
+        lParentFolder = DirectCast(lParent.Tag, OSNodeData)
         If piForceExpandParent Then
           ExpandNodeByProgram(lParent)
         Else
           ' When a parent is not forced open, it is expanded only if its own parent is not in the
           ' tree. On the first load this opens the top-level folders and leaves deeper ones
           ' collapsed.
-          If Not (lFP Is Nothing) AndAlso Not mAllTreeNodes.ContainsKey(lFP.ParentID) Then
+          If Not (lParentFolder Is Nothing) AndAlso Not mAllTreeNodes.ContainsKey(lParentFolder.ParentID) Then
             ExpandNodeByProgram(lParent)
           End If
         End If
@@ -329,12 +329,12 @@ Friend Class OSFormCreateReference
     Dim lNewFolderName As String
 
     Dim lMsgList As BExMessages = Nothing
-    Dim mMsgText As String
+    Dim lMsgText As String
     lNewFolderName = OSGlobal.TextPool("029", "New Folder")
 
     Dim lCurView As String = mViewID
-    Dim lSelFd As OSNodeData = SelectedFolder
-    If lSelFd Is Nothing Then
+    Dim lSelFolder As OSNodeData = SelectedFolder
+    If lSelFolder Is Nothing Then
       Exit Sub
     End If
 
@@ -344,25 +344,25 @@ Friend Class OSFormCreateReference
 
     Me.Cursor = Cursors.WaitCursor
 
-    Dim lNewFolder As OSNodeData = mDataProv.CreateFolder(lCurView, lSelFd.RoleKey, _
+    Dim lNewFolder As OSNodeData = mDataProv.CreateFolder(lCurView, lSelFolder.RoleKey, _
                                 lNewFolderName, lMsgList)
     Me.Cursor = Cursors.Default
 
     If Not (lNewFolder Is Nothing) Then
       'Parent key not set
-      lNewFolder.ParentID = lSelFd.NodeID
+      lNewFolder.ParentID = lSelFolder.NodeID
 
       'Rebuild treeview at the current selection
 
       AddFolderToTree(lNewFolder, True, True)
 
       mResult.FolderCreated = True
-      mMsgText = ""
+      lMsgText = ""
     Else
-      mMsgText = OSGlobal.TextPool("056", "Folder could not be created.")
+      lMsgText = OSGlobal.TextPool("056", "Folder could not be created.")
     End If
 
-    HandleMessages(lMsgList, mMsgText)
+    HandleMessages(lMsgList, lMsgText)
   End Sub
 
   Private Sub OnDeleteFolder()

@@ -159,7 +159,7 @@ Friend Class OSGlobal
     ''' <summary>
     ''' System independent debugging support.
     ''' </summary>
-    Public Shared Sub DebugMessage2(ByVal pMsg As String)
+    Public Shared Sub DebugMessage(ByVal pMsg As String)
         MsgBox(pMsg)
     End Sub
 

@@ -170,14 +170,14 @@ Friend Class OSNodeCache
   ''' The match uses OSNodeData.IsEqual on all fields, not reference identity, and only the first
   ''' match is removed.
   ''' </summary>
-  Public Sub RemoveNodeFromExistingEntry(ByVal piIParams As OSGetNodesIParams, ByVal piNewNode As OSNodeData)
+  Public Sub RemoveNodeFromExistingEntry(ByVal piIParams As OSGetNodesIParams, ByVal piNode As OSNodeData)
 
     SyncLock Me
 
       Dim lEParams As OSGetNodesEParams
       lEParams = GetEntry(piIParams)
       If Not lEParams Is Nothing Then
-        lEParams.NodesTable.Remove(piNewNode)
+        lEParams.NodesTable.Remove(piNode)
       End If
 
     End SyncLock

@@ -6,8 +6,8 @@ Imports System.Collections
 Friend Class OSViewInfoList
   Inherits System.Collections.CollectionBase
 
-  Public Sub Add(ByVal piObjTypeInfo As OSViewInfo)
-    Me.List.Add(piObjTypeInfo)
+  Public Sub Add(ByVal piViewInfo As OSViewInfo)
+    Me.List.Add(piViewInfo)
   End Sub 'Add
 
   Public Property Item(ByVal piIndex As Integer) As OSViewInfo

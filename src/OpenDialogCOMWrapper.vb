@@ -130,10 +130,8 @@ Public Class OpenDialogCOMWrapper
         End If
 
         Try
-            ' Inside this Try block mMessages names this local collection, and the string field is
-            ' reached only as Me.mMessages. In the Catch the name means the field again.
-            Dim mMessages As BExMessages
-            mMessages = New BExMessages()
+            Dim lMessages As BExMessages
+            lMessages = New BExMessages()
             Dim provider As IOSServicesProvider
 
             provider = OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
@@ -147,10 +145,10 @@ Public Class OpenDialogCOMWrapper
             ' The factory hands every caller the same provider, so this flag stays set for later
             ' calls until it is overwritten.
             provider.B4HANA = mB4HANA
-            Dim result As OSOpenResult = provider.OpenObject(objType, selectableTypes, Nothing, Me.mTitle, mMessages)
+            Dim result As OSOpenResult = provider.OpenObject(objType, selectableTypes, Nothing, Me.mTitle, lMessages)
             ' Only the text of the last message is kept.
-            If Not mMessages.LastMessage Is Nothing Then
-                Me.mMessages = mMessages.LastMessage.Text
+            If Not lMessages.LastMessage Is Nothing Then
+                Me.mMessages = lMessages.LastMessage.Text
             End If
             ' Nothing means no selection. Run then still returns True, with OKCode 1.
             If Not result Is Nothing Then
@@ -163,10 +161,10 @@ Public Class OpenDialogCOMWrapper
                 SelectedItem.ObjType = result.SelectedObjectInfo.ObjType.ToString()
                 SelectedItem.Uid = ""
 
-                provider.UpdateHistoryEntry(result.SelectedObjectInfo.ObjType, result.SelectedObjectInfo.ObjKey, mMessages)
+                provider.UpdateHistoryEntry(result.SelectedObjectInfo.ObjType, result.SelectedObjectInfo.ObjKey, lMessages)
                 ' A message from the history update replaces the one from the dialog.
-                If Not mMessages.LastMessage Is Nothing Then
-                    Me.mMessages = mMessages.LastMessage.Text
+                If Not lMessages.LastMessage Is Nothing Then
+                    Me.mMessages = lMessages.LastMessage.Text
                 End If
             End If
 

@@ -116,18 +116,16 @@ Public Class SaveDialogCOMWrapper
         End If
 
         Try
-            ' Inside this Try block mMessages names this local collection. The string field is
-            ' reached only as Me.mMessages.
-            Dim mMessages As BExMessages
-            mMessages = New BExMessages()
+            Dim lMessages As BExMessages
+            lMessages = New BExMessages()
             Dim provider As IOSServicesProvider
 
             provider = OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
             ' The provider is shared, so this value also applies to a later PostProcessSaveAsNew.
             provider.B4HANA = mB4HANA
-            Dim result As OSSaveAsNewResult = provider.SaveObjectAsNew(objType, "", "", Nothing, Me.mTitle, mMessages)
-            If Not mMessages.LastMessage Is Nothing Then
-                Me.mMessages = mMessages.LastMessage.Text
+            Dim result As OSSaveAsNewResult = provider.SaveObjectAsNew(objType, "", "", Nothing, Me.mTitle, lMessages)
+            If Not lMessages.LastMessage Is Nothing Then
+                Me.mMessages = lMessages.LastMessage.Text
             End If
             ' This check runs after the dialog has returned. When it fails, the dialog message is
             ' replaced, OKCode stays 1 and mSaveAsNewResult keeps its previous value.
@@ -169,12 +167,12 @@ Public Class SaveDialogCOMWrapper
 
         Try
             ' A fresh collection, so only messages from this call can be reported.
-            Dim localmMessages As BExMessages = New BExMessages()
+            Dim lMessages As BExMessages = New BExMessages()
             Dim provider As IOSServicesProvider = OSServicesFactory.GetOpenSaveServicesProvider(OSDataProvType.System70)
 
-            Me.mPostProcSaveAsNewResult = provider.PostProcessSaveAsNew(mSaveAsNewResult, localmMessages)
-            If Not localmMessages.LastMessage Is Nothing Then
-                Me.mMessages = localmMessages.LastMessage.Text
+            Me.mPostProcSaveAsNewResult = provider.PostProcessSaveAsNew(mSaveAsNewResult, lMessages)
+            If Not lMessages.LastMessage Is Nothing Then
+                Me.mMessages = lMessages.LastMessage.Text
             End If
 
         Catch Exc As Exception
