@@ -288,7 +288,7 @@ Partial Friend Class OSDialogForm
         End If
     End Sub
 
-    Private Sub OpenSaveForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub OSDialogForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         InitTexts()
         Me.Cursor = Cursors.Default
         ' The Load handler only sets up texts and the cursor. Loading the folder is left to
