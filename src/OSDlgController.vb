@@ -1094,8 +1094,8 @@ Friend NotInheritable Class OSDlgController
 
             lObjType = SelectedSubObjType
 
-            ' All searches only on the attributes common to every selectable
-            ' subtype.
+            ' With All selected, the search uses only the attributes common to every
+            ' selectable subtype.
             If lObjType = BExObjectType.All Then
                 Return CommonSearchAttributes
             Else
