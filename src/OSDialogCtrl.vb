@@ -1048,6 +1048,7 @@ Friend Class OSDialogCtrl
 
 				' get attributes based on selected objtype
                    mSearchOptions.Init(BExObjectType.ObjTypeCompoundAttribute) ' = compound attributes + ic-objects
+                   UpdateSearchAttributes()
 
 				' set proper height for selected InfoProvider
 				pnlAdvancedSearch.Height = mSearchOptions.Height
